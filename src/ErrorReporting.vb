@@ -185,7 +185,7 @@ Public Class ErrorReporting
         ' write time.
         Me.BuildDate = New IO.FileInfo(System.Reflection.Assembly.GetCallingAssembly.Location).LastWriteTime
         Me.ExecutablePath = System.Reflection.Assembly.GetCallingAssembly.Location
-        Me.WindowsRoot = IO.Path.GetDirectoryName(Environment.SystemDirectory)
+        Me.WindowsRoot = Environment.GetFolderPath(Environment.SpecialFolder.Windows)
         Me.SystemRoot = Environment.SystemDirectory
         Me.Locale = System.Globalization.CultureInfo.CurrentCulture.EnglishName
         Me.Errors = New List(Of ErrorLog)
