@@ -32,6 +32,7 @@ Partial Class frmSubmitErrorReport
         '
         Me.lvwErrors.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.colMessage, Me.colDate})
         Me.lvwErrors.FullRowSelect = True
+        Me.lvwErrors.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
         Me.lvwErrors.Location = New System.Drawing.Point(12, 12)
         Me.lvwErrors.Name = "lvwErrors"
         Me.lvwErrors.Size = New System.Drawing.Size(400, 150)
