@@ -35,8 +35,9 @@ Class MainForm
         ClientSize = New Size(600, 160)
         tlsMain.Items.Add(New ToolStripButton("Check for Updates") With {.Name = "tlsBtnUpdater"})
         tlsMain.Items.Add(New ToolStripButton("E-mail Error Log", Nothing, Sub() Reporting.SendToEmail()))
-        Controls.Add(New Button With {.Text = "Cause an Error", .AutoSize = True, .Location = New Point(12, 60)})
-        AddHandler Controls(0).Click, Sub() Throw New InvalidOperationException("The example host failed on purpose.")
+        Dim btnError As New Button With {.Text = "Cause an Error", .AutoSize = True, .Location = New Point(12, 60)}
+        AddHandler btnError.Click, Sub() Throw New InvalidOperationException("The example host failed on purpose.")
+        Controls.Add(btnError)
         Controls.Add(tlsMain)
     End Sub
 
