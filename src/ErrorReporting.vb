@@ -220,7 +220,10 @@ Public Class ErrorReporting
             ' nothing is recorded. Empty or null messages are ignored.
             If _Errors IsNot Nothing AndAlso Not String.IsNullOrEmpty(vError) Then
                 ' Newest errors go first. Every accepted error rewrites the whole log at once.
-                _Errors.Insert(0, New ErrorLog(vError, Now, vSourceName))
+                ' The lock keeps this apart from an upload's completion on another thread.
+                SyncLock Me
+                    _Errors.Insert(0, New ErrorLog(vError, Now, vSourceName))
+                End SyncLock
                 ' A new error clears the denial flag, so the user can be asked again.
                 _IsUserDenied = False
                 Save()
@@ -278,31 +281,35 @@ Public Class ErrorReporting
             sPath = IO.Path.Combine(sPath, "Errors.Log")
 
 
-            Try
-                Dim writer As XmlTextWriter = Nothing
-                Dim ser As XmlSerializer = Nothing
+            ' Uploads complete on other threads, so writing the log is serialized with the
+            ' changes to Errors.
+            SyncLock Me
                 Try
+                    Dim writer As XmlTextWriter = Nothing
+                    Dim ser As XmlSerializer = Nothing
+                    Try
 
-                    ser = New XmlSerializer(Me.GetType())
-                    writer = New XmlTextWriter(sPath, Encoding.UTF8)
-                    writer.Formatting = Formatting.Indented
-                    writer.WriteStartDocument()
-                    ' The comment is written before the root element.
-                    writer.WriteComment(String.Format("{0} {1} Error Reporting File", _ProductName, _Version))
-                    ser.Serialize(writer, Me)
-                    Return True
+                        ser = New XmlSerializer(Me.GetType())
+                        writer = New XmlTextWriter(sPath, Encoding.UTF8)
+                        writer.Formatting = Formatting.Indented
+                        writer.WriteStartDocument()
+                        ' The comment is written before the root element.
+                        writer.WriteComment(String.Format("{0} {1} Error Reporting File", _ProductName, _Version))
+                        ser.Serialize(writer, Me)
+                        Return True
 
+                    Catch ex As Exception
+                        Exit Try
+
+                    Finally
+
+                        If writer IsNot Nothing Then writer.Close()
+
+                    End Try
                 Catch ex As Exception
-                    Exit Try
-
-                Finally
-
-                    If writer IsNot Nothing Then writer.Close()
 
                 End Try
-            Catch ex As Exception
-
-            End Try
+            End SyncLock
 
         Catch ex As Exception
 
@@ -472,8 +479,9 @@ Public Class ErrorReporting
     End Sub
 
     ''' <summary>
-    ''' When synchronous, this returns True only for an exact "OK" reply, after clearing and
-    ''' re-saving the log. When asynchronous, it returns True as soon as the upload is started.
+    ''' When synchronous, this returns True only for an exact "OK" reply, after removing the
+    ''' uploaded errors and re-saving the log. When asynchronous, it returns True as soon as the
+    ''' upload is started.
     ''' </summary>
     Public Function SubmitReport(Optional ByVal isAsync As Boolean = False) As Boolean
 
@@ -481,6 +489,7 @@ Public Class ErrorReporting
         Dim errRptFilePath As String
         Dim rData As Byte()
         Dim rText As String
+        Dim sentErrors As ErrorLog()
 
         Try
             errReport = "http://www.errorreports.example/error/errorsubmit.php"
@@ -492,6 +501,11 @@ Public Class ErrorReporting
                 errRptFilePath = IO.Path.Combine(errRptFilePath, "Errors.Log")
 
                 If IO.File.Exists(errRptFilePath) Then
+                    ' These are the errors in the saved log. Only they are removed after an
+                    ' "OK", so errors added during the upload are kept.
+                    SyncLock Me
+                        sentErrors = Me.Errors.ToArray()
+                    End SyncLock
 
                     ' Because mClient is WithEvents, assigning a new client moves the
                     ' completion handler to it.
@@ -512,12 +526,14 @@ Public Class ErrorReporting
                             ' trailing newline does not count as success.
                             If rText = "OK" Then
                                 Debug.Print("Sent OK")
-                                Me.Errors.Clear()
+                                SyncLock Me
+                                    Me.Errors.RemoveAll(Function(x) sentErrors.Contains(x))
+                                End SyncLock
                                 Me.Save()
                                 Return True
                             End If
                         Else
-                            .UploadFileAsync(New Uri(errReport), errRptFilePath)
+                            .UploadFileAsync(New Uri(errReport), "POST", errRptFilePath, sentErrors)
                             Return True
                         End If
                     End With
@@ -622,7 +638,10 @@ Public Class ErrorReporting
                 rText = System.Text.Encoding.UTF8.GetString(e.Result)
                 If rText = "OK" Then
                     Debug.Print("Sent OK")
-                    Me.Errors.Clear()
+                    ' UserState holds the errors that this upload sent.
+                    SyncLock Me
+                        Me.Errors.RemoveAll(Function(x) CType(e.UserState, ErrorLog()).Contains(x))
+                    End SyncLock
                     Me.Save()
                 End If
             Else

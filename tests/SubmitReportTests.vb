@@ -1,7 +1,7 @@
 Public Class SubmitReportTests
 
     <Fact>
-    Sub SubmitReport_OkClearsAndResaves_OtherReplyKeepsErrors()
+    Sub SubmitReport_OkRemovesTheUploadedErrorsAndResaves_OtherReplyKeepsErrors()
         Dim er As ErrorReporting = NewReporter()
         er.AddError("boom", "Main")
         Using server As New UploadServer("OK" & vbLf)
@@ -10,22 +10,32 @@ Public Class SubmitReportTests
         Assert.Single(er.Errors)
 
         Using server As New UploadServer("OK")
+            server.Hold.Reset()
+            Threading.Tasks.Task.Run(Sub()
+                                         WaitFor(Function() server.Requests = 1)
+                                         er.AddError("during upload", "Main")
+                                         server.Hold.Set()
+                                     End Sub)
             Assert.True(er.SubmitReport())
         End Using
-        Assert.Empty(er.Errors)
+        Assert.Equal("during upload", Assert.Single(er.Errors).Message)
         Assert.DoesNotContain("boom", File.ReadAllText(LogPath(er)))
     End Sub
 
     <Fact>
-    Sub SubmitReportOnThread_OkClearsErrors()
+    Sub SubmitReportOnThread_OkClearsOnlyTheUploadedErrors()
         Dim er As ErrorReporting = NewReporter()
         er.AddError("boom", "Main")
         Using server As New UploadServer("OK")
+            server.Hold.Reset()
             er.SubmitReportOnThread()
-            WaitFor(Function() er.Errors.Count = 0)
+            WaitFor(Function() server.Requests = 1)
+            er.AddError("during upload", "Main")
+            server.Hold.Set()
+            WaitFor(Function() er.Errors.Count < 2)
             Assert.Equal(1, server.Requests)
         End Using
-        Assert.Empty(er.Errors)
+        Assert.Equal("during upload", Assert.Single(er.Errors).Message)
     End Sub
 
     <Fact>

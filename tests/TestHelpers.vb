@@ -59,6 +59,8 @@ Class UploadServer
     Private ReadOnly mReply As String
     Private ReadOnly mStatus As Integer
     Public Requests As Integer
+    ''' <summary>Reset to hold each reply, after the request is counted, until it is set.</summary>
+    Public ReadOnly Hold As New Threading.ManualResetEventSlim(True)
 
     Sub New(ByVal reply As String, Optional ByVal status As Integer = 200)
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
@@ -82,12 +84,13 @@ Class UploadServer
             Return
         End Try
         ctx.Request.InputStream.CopyTo(Stream.Null)
+        Threading.Interlocked.Increment(Requests)
+        Hold.Wait()
         Dim data As Byte() = Text.Encoding.UTF8.GetBytes(mReply)
         ctx.Response.StatusCode = mStatus
         ctx.Response.ContentLength64 = data.Length
         ctx.Response.OutputStream.Write(data, 0, data.Length)
         ctx.Response.Close()
-        Threading.Interlocked.Increment(Requests)
     End Sub
 
     Sub Dispose() Implements IDisposable.Dispose
