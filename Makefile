@@ -11,8 +11,10 @@ build:
 	gcc -shared -fPIC -o tests/$(OUT)/MAPI32.DLL stubs/mapi32.c
 	cp tests/$(OUT)/MAPI32.DLL example/$(OUT)/
 
+# -noreset: Xvfb otherwise resets when its first, short-lived client disconnects, and Windows
+# Forms' own connection then fails now and then.
 test: build
-	xvfb-run -a env MONO_IOMAP=all XDG_CONFIG_HOME=$$(mktemp -d) \
+	xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" env MONO_IOMAP=all XDG_CONFIG_HOME=$$(mktemp -d) \
 	  mono $(PACKAGES)xunit.runner.console/2.9.3/tools/net48/xunit.console.exe \
 	  tests/$(OUT)/WTErrorReportingErrors.Tests.dll -noappdomain
 
