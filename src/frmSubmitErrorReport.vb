@@ -6,9 +6,12 @@ Public Class frmSubmitErrorReport
         btnDontSend.Text = GetStringByID(2024, "Don't Send")
 
         With modGlobal.ErrorReporting
-            For Each err As ErrorLog In .Errors
-                lvwErrors.Items.Add(err.Message).SubItems.Add(err.ErrorDate.ToString())
-            Next
+            ' An upload that completes on another thread may be removing the errors it sent.
+            SyncLock modGlobal.ErrorReporting
+                For Each err As ErrorLog In .Errors
+                    lvwErrors.Items.Add(err.Message).SubItems.Add(err.ErrorDate.ToString())
+                Next
+            End SyncLock
             txtEmail.Text = .Email
             If .Comments IsNot Nothing Then txtComments.Text = System.Text.Encoding.UTF8.GetString(.Comments)
         End With
