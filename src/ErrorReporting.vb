@@ -277,7 +277,6 @@ Public Class ErrorReporting
         Try
             Dim sPath As String = Me.GetSystemRoamingFolderPath(Application.ExecutablePath, Application.CompanyName, Application.ProductName)
             If Not IO.Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
-            If Not Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
             sPath = IO.Path.Combine(sPath, "Errors.Log")
 
 
@@ -327,7 +326,6 @@ Public Class ErrorReporting
         Try
             Dim sPath As String = Me.GetSystemRoamingFolderPath(Application.ExecutablePath, Application.CompanyName, Application.ProductName)
             If Not IO.Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
-            If Not Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
             sPath = IO.Path.Combine(sPath, "Errors.Log")
 
             If IO.File.Exists(sPath) Then
@@ -375,7 +373,6 @@ Public Class ErrorReporting
         Try
             Dim sPath As String = Me.GetSystemRoamingFolderPath(Application.ExecutablePath, Application.CompanyName, Application.ProductName)
             If Not IO.Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
-            If Not Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
             sPath = IO.Path.Combine(sPath, "Errors.Log")
 
             If IO.File.Exists(sPath) Then
@@ -397,7 +394,6 @@ Public Class ErrorReporting
         Try
             Dim sPath As String = Me.GetSystemRoamingFolderPath(Application.ExecutablePath, Application.CompanyName, Application.ProductName)
             If Not IO.Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
-            If Not Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
             sPath = IO.Path.Combine(sPath, "Errors.Log")
 
 
@@ -421,7 +417,6 @@ Public Class ErrorReporting
         Try
             Dim sPath As String = Me.GetSystemRoamingFolderPath(Application.ExecutablePath, Application.CompanyName, Application.ProductName)
             If Not IO.Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
-            If Not Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
             sPath = IO.Path.Combine(sPath, "Errors.Log")
 
             If IO.File.Exists(sPath) Then
@@ -442,7 +437,6 @@ Public Class ErrorReporting
         Try
             Dim sPath As String = Me.GetSystemRoamingFolderPath(Application.ExecutablePath, Application.CompanyName, Application.ProductName)
             If Not IO.Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
-            If Not Directory.Exists(sPath) Then IO.Directory.CreateDirectory(sPath)
             sPath = IO.Path.Combine(sPath, "Errors.Log")
 
             If IO.File.Exists(sPath) Then
@@ -497,7 +491,6 @@ Public Class ErrorReporting
 
                 errRptFilePath = Me.GetSystemRoamingFolderPath(Application.ExecutablePath, Application.CompanyName, Application.ProductName)
                 If Not IO.Directory.Exists(errRptFilePath) Then IO.Directory.CreateDirectory(errRptFilePath)
-                If Not Directory.Exists(errRptFilePath) Then IO.Directory.CreateDirectory(errRptFilePath)
                 errRptFilePath = IO.Path.Combine(errRptFilePath, "Errors.Log")
 
                 If IO.File.Exists(errRptFilePath) Then
