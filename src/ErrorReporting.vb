@@ -479,14 +479,14 @@ Public Class ErrorReporting
     ''' </summary>
     Public Function SubmitReport(Optional ByVal isAsync As Boolean = False) As Boolean
 
-        Dim errReport As String
+        Dim errReportUrl As String
         Dim errRptFilePath As String
         Dim rData As Byte()
         Dim rText As String
         Dim sentErrors As ErrorLog()
 
         Try
-            errReport = "http://www.errorreports.example/error/errorsubmit.php"
+            errReportUrl = "http://www.errorreports.example/error/errorsubmit.php"
             If Me.Save Then
 
                 errRptFilePath = Me.GetSystemRoamingFolderPath(Application.ExecutablePath, Application.CompanyName, Application.ProductName)
@@ -513,7 +513,7 @@ Public Class ErrorReporting
                         .Headers.Add("UPLOAD_ID", "YOUR_UPLOAD_ID")
                         If Not isAsync Then
                             ' UploadFile sends the file as a multipart form POST.
-                            rData = .UploadFile(errReport, errRptFilePath)
+                            rData = .UploadFile(errReportUrl, errRptFilePath)
                             rText = System.Text.Encoding.UTF8.GetString(rData)
                             ' The comparison is exact and case-sensitive, so a reply with a
                             ' trailing newline does not count as success.
@@ -526,7 +526,7 @@ Public Class ErrorReporting
                                 Return True
                             End If
                         Else
-                            .UploadFileAsync(New Uri(errReport), "POST", errRptFilePath, sentErrors)
+                            .UploadFileAsync(New Uri(errReportUrl), "POST", errRptFilePath, sentErrors)
                             Return True
                         End If
                     End With
