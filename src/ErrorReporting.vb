@@ -487,6 +487,11 @@ Public Class ErrorReporting
 
         Try
             errReportUrl = "http://www.errorreports.example/error/errorsubmit.php"
+            ' Taken before the log is written, so every error here is in the uploaded file. Only
+            ' these are removed after an "OK"; one added meanwhile stays, at worst sent twice.
+            SyncLock Me
+                sentErrors = Me.Errors.ToArray()
+            End SyncLock
             If Me.Save Then
 
                 errRptFilePath = Me.GetSystemRoamingFolderPath(Application.ExecutablePath, Application.CompanyName, Application.ProductName)
@@ -494,11 +499,6 @@ Public Class ErrorReporting
                 errRptFilePath = IO.Path.Combine(errRptFilePath, "Errors.Log")
 
                 If IO.File.Exists(errRptFilePath) Then
-                    ' These are the errors in the saved log. Only they are removed after an
-                    ' "OK", so errors added during the upload are kept.
-                    SyncLock Me
-                        sentErrors = Me.Errors.ToArray()
-                    End SyncLock
 
                     ' Because mClient is WithEvents, assigning a new client moves the
                     ' completion handler to it.
